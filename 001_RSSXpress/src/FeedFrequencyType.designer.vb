@@ -1,0 +1,5 @@
+Public Enum FeedFrequencyType
+    All
+    OnlyDefault
+    AllExceptFrequencyNever
+End Enum
