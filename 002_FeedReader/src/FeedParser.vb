@@ -246,7 +246,7 @@ Public Class Feed
                     result.exceptions = readerFeed.exceptions
                 End If
 
-                feedReader_.Close()
+                If feedReader_ IsNot Nothing Then feedReader_.Close()
                 feedStream.Close()
                 feedStream.Dispose()
             End Try

@@ -369,8 +369,8 @@ Public Class FeedReader
                         item.link = New Uri(XmlNodeLink.InnerText)
                     Else
                         ' An Atom link with empty text takes its href when rel is alternate.
-                        If (XmlNodeLink.Attributes.Item("rel").InnerText = "alternate" AndAlso XmlNodeLink.Attributes.Item("href") IsNot Nothing) Then
-                            item.link = New Uri(XmlNodeLink.Attributes.Item("href").InnerText)
+                        If (XmlNodeLink.Attributes.GetNamedItem("rel").InnerText = "alternate" AndAlso XmlNodeLink.Attributes.GetNamedItem("href") IsNot Nothing) Then
+                            item.link = New Uri(XmlNodeLink.Attributes.GetNamedItem("href").InnerText)
                         End If
                     End If
                 End If
@@ -461,11 +461,11 @@ Public Class FeedReader
                     Dim enclosureXML As XmlNode = searchNode(itemXmlNode, itemsMapping(10))
                     If enclosureXML IsNot Nothing Then
                         Dim enclosure As New ItemEnclosure
-                        If (Not enclosureXML.Attributes.Item(itemsMapping(11)) Is Nothing) Then enclosure.url = enclosureXML.Attributes.Item(itemsMapping(11)).InnerText
+                        If (Not enclosureXML.Attributes.GetNamedItem(itemsMapping(11)) Is Nothing) Then enclosure.url = enclosureXML.Attributes.GetNamedItem(itemsMapping(11)).InnerText
                         ' The length goes through Long.Parse, so non-numeric text throws out of
                         ' Read.
-                        If (Not enclosureXML.Attributes.Item(itemsMapping(12)) Is Nothing AndAlso Not enclosureXML.Attributes.Item(itemsMapping(12)).InnerText = "") Then enclosure.lenght = Long.Parse(enclosureXML.Attributes.Item(itemsMapping(12)).InnerText)
-                        If (Not enclosureXML.Attributes.Item(itemsMapping(13)) Is Nothing) Then enclosure.type = enclosureXML.Attributes.Item(itemsMapping(13)).InnerText
+                        If (Not enclosureXML.Attributes.GetNamedItem(itemsMapping(12)) Is Nothing AndAlso Not enclosureXML.Attributes.GetNamedItem(itemsMapping(12)).InnerText = "") Then enclosure.lenght = Long.Parse(enclosureXML.Attributes.GetNamedItem(itemsMapping(12)).InnerText)
+                        If (Not enclosureXML.Attributes.GetNamedItem(itemsMapping(13)) Is Nothing) Then enclosure.type = enclosureXML.Attributes.GetNamedItem(itemsMapping(13)).InnerText
                         item.enclosure = enclosure
                     End If
                 End If
