@@ -9,3 +9,7 @@ Enum ApplicationState
     Running
     Closing
 End Enum
+
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+End Class
