@@ -18,12 +18,11 @@ Public Class INIReader
         End If
         For Each line As String In File.ReadAllLines(iniPath)
             line = line.Trim()
+            Dim equalsAt As Integer = line.IndexOf("=")
             If line.StartsWith("[") AndAlso line.EndsWith("]") Then
                 inSection = String.Equals(line.Substring(1, line.Length - 2).Trim(), section, StringComparison.OrdinalIgnoreCase)
-            ElseIf inSection AndAlso line.IndexOf("=") > 0 Then
-                If String.Equals(line.Substring(0, line.IndexOf("=")).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
-                    Return line.Substring(line.IndexOf("=") + 1).Trim()
-                End If
+            ElseIf inSection AndAlso equalsAt > 0 AndAlso String.Equals(line.Substring(0, equalsAt).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
+                Return line.Substring(equalsAt + 1).Trim()
             End If
         Next
         Return ""
