@@ -134,7 +134,6 @@ Public Class Feed
     Private statusCode As HttpStatusCode = Nothing
     Private _versionFeed As FeedVersion = FeedVersion.Empty
     Private Shared url As String = ""
-    Private Shared encoding As String = ""
 
     Public Property channels() As FeedChannelCollection
         Get
@@ -173,6 +172,7 @@ Public Class Feed
         Dim result As New Feed
         Dim readerFeed As Feed = Nothing
         Dim feedStream As Stream = Nothing
+        Dim encoding As String = ""
         ' The URI is re-parsed only to read its scheme, which selects the branch below.
         Dim requestUri As System.Uri = New System.Uri(request.RequestUri.ToString())
         url = request.RequestUri.ToString()
@@ -251,6 +251,7 @@ Public Class Feed
                 feedStream.Dispose()
             End Try
         Else
+            If feedStream IsNot Nothing Then feedStream.Close()
             Throw New ApplicationException("Not a valid Url")
         End If
 

@@ -41,6 +41,24 @@ Public Class FeedReadTests
     End Sub
 
     <Fact>
+    Public Sub ReadsGzipAndPlainFeedsOnTwoThreadsAtOnce()
+        Using server As New FeedServer
+            server.Bodies("/feed") = Rss20
+            Dim logsFolder As String = NewFolder()
+            Dim readMany = Sub(gzip As Boolean)
+                               For i As Integer = 1 To 50
+                                   Dim request As HttpWebRequest = WebRequest.Create(server.Url & "feed")
+                                   If gzip Then request.Headers.Add("Accept-Encoding", "gzip")
+                                   Assert.Equal("News", Feed.Read(request, "", logsFolder, True, "Tester/1.0").channels(0).title)
+                               Next
+                           End Sub
+            Dim gzipped As Task = Task.Run(Sub() readMany(True))
+            readMany(False)
+            gzipped.Wait()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReadReportsHttpAndFormatErrors()
         Using server As New FeedServer
             server.Bodies("/empty") = Nothing
