@@ -573,7 +573,7 @@ Public Class FeedDate
     Private heures As Integer = -1
     Private minutes As Integer = -1
     Private secondes As Integer = -1
-    Private GMT As Integer = -1
+    Private GMT As Double = -1
 
     Private months() As String = {"Jan", "Feb", "Mar", "Apr", "May", "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Dec"}
 
@@ -602,9 +602,9 @@ Public Class FeedDate
         Dim dateTable() As String
         Dim heureTable() As String
 
-        ' Drops the five-character weekday prefix such as "Tue, ". The rest must be "day month
-        ' year hh:mm:ss zone" separated by single spaces, or an index below throws.
-        date_ = dateString.Substring(5)
+        ' Drops the optional weekday prefix such as "Tue, ". The rest must be "day month year
+        ' hh:mm:ss zone" separated by single spaces, or an index below throws.
+        date_ = dateString.Substring(dateString.IndexOf(",") + 1).TrimStart()
         dateTable = date_.Split(Char.Parse(" "))
         heureTable = dateTable(3).Split(Char.Parse(":"))
 
@@ -644,10 +644,9 @@ Public Class FeedDate
         heures = Integer.Parse(dateTable.Substring(11, 2))
         minutes = Integer.Parse(dateTable.Substring(14, 2))
         secondes = Integer.Parse(dateTable.Substring(17, 2))
-        ' Everything after the seconds counts as the zone. "Z" gives 0 and "+01:00" gives 1. With
-        ' fractional seconds such as ".25Z", the text reaches the three-letter lookup, finds no
-        ' entry and yields 0.
-        GMT = CheckGMT(dateTable.Substring(19))
+        ' Everything after the seconds and their fraction counts as the zone. "Z" and ".25Z" give 0,
+        ' and "+01:00" gives 1.
+        GMT = CheckGMT(dateTable.Substring(19).TrimStart(".0123456789".ToCharArray()))
 
         Dim pubDate As DateTime = New DateTime(annee, mois, jour, heures, minutes, secondes)
         pubDate = pubDate.AddHours(-GMT)
@@ -696,9 +695,9 @@ Public Class FeedDate
         Return CInt(military(GMTtime.ToUpper()))
     End Function
 
-    Private Function GMTFormatChiffres(ByVal GMTtime As String) As Integer
-        'Non Military
-        Return Integer.Parse(GMTtime.Substring(0, 3))
+    Private Function GMTFormatChiffres(ByVal GMTtime As String) As Double
+        'Non Military: hours, then the minutes of "+0530" or "+05:30" with the same sign
+        Return Integer.Parse(GMTtime.Substring(0, 3)) + If(GMTtime.StartsWith("-"), -1, 1) * Val(GMTtime.Substring(3).Replace(":", "")) / 60
     End Function
 
     Private Function GMTFormat3Lettres(ByVal GMTtime As String) As Integer
@@ -716,7 +715,7 @@ Public Class FeedDate
         Return CInt(letters(GMTtime.ToUpper()))
     End Function
 
-    Private Function CheckGMT(ByVal GMTtime As String) As Integer
+    Private Function CheckGMT(ByVal GMTtime As String) As Double
         ' Strips leading spaces. An empty or all-space zone throws from Substring, which sends the
         ' caller to its fallback.
         While GMTtime.Substring(0, 1) = " "

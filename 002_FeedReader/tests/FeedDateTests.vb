@@ -6,6 +6,7 @@ Public Class FeedDateTests
     <InlineData("Tue, 10 Jun 03 04:00:00 GMT", "10/06/2003 04:00:00")>
     <InlineData("2003-12-13T18:30:02Z", "13/12/2003 18:30:02")>
     <InlineData("2003-12-13T18:30:02+01:00", "13/12/2003 17:30:02")>
+    <InlineData("2003-12-13T18:30:02.25+01:00", "13/12/2003 17:30:02")>
     Public Sub ConvertsRssAndAtomDatesToUtc(ByVal text As String, ByVal expected As String)
         Assert.Equal(expected, New FeedDate(text, False).GetDate())
     End Sub
