@@ -70,7 +70,8 @@ Public Class FeedReader
         If Not xmlNode Is Nothing Then
             rootXmlNode = xmlNode
             ' Commas become dots, so a version of "2,0" is still recognised as 2.0.
-            Dim temp As String = xmlNode.Attributes.GetNamedItem("version").InnerText.Replace(",", ".")
+            Dim temp As String = ""
+            If xmlNode.Attributes.GetNamedItem("version") IsNot Nothing Then temp = xmlNode.Attributes.GetNamedItem("version").InnerText.Replace(",", ".")
             Select Case temp
                 Case "0.91"
                     feed.versionFeed = FeedVersion.RSS091
@@ -155,7 +156,8 @@ Public Class FeedReader
             Dim xmlNodeList As XmlNodeList = xmlNode.ChildNodes
             Dim xmlNodeTemp As XmlNode
             For Each xmlNodeTemp In xmlNodeList
-                If (xmlNodeTemp.Name = alternateName) AndAlso (Not (xmlNodeTemp.Attributes(attribute) Is Nothing)) AndAlso (xmlNodeTemp.Attributes(attribute).InnerText = value) Then
+                ' An element without the attribute matches 'alternate', as Atom 1.0 reads a link without rel.
+                If (xmlNodeTemp.Name = alternateName) AndAlso If(xmlNodeTemp.Attributes(attribute) Is Nothing, value = "alternate", xmlNodeTemp.Attributes(attribute).InnerText = value) Then
                     results = xmlNodeTemp
                     Exit For
                 End If
@@ -331,7 +333,10 @@ Public Class FeedReader
         If channelsMapping(11) <> empty Then
             Dim imageLinkNode As XmlNode = searchNode(context, channelsMapping(11))
             If Not imageLinkNode Is Nothing Then
-                image.link = New Uri(imageLinkNode.InnerText)
+                Try
+                    image.link = New Uri(imageLinkNode.InnerText)
+                Catch ex As UriFormatException
+                End Try
             End If
         End If
 
@@ -359,17 +364,24 @@ Public Class FeedReader
         If Not itemsXmlNode Is Nothing Then
             For Each itemXmlNode In itemsXmlNode
                 Dim item As New FeedItem
-                item.title = searchNode(itemXmlNode, itemsMapping(1)).InnerText
+                Dim titleNode As XmlNode = searchNode(itemXmlNode, itemsMapping(1))
+                If titleNode IsNot Nothing Then
+                    item.title = titleNode.InnerText
+                End If
                 Dim XmlNodeLink As XmlNode = searchNode(itemXmlNode, itemsMapping(2))
                 ' An item with no link inherits the channel link.
                 If XmlNodeLink Is Nothing Then
                     item.link = channel.link
                 Else
                     If XmlNodeLink.InnerText <> "" Then
-                        item.link = New Uri(XmlNodeLink.InnerText)
+                        ' A link that is not a valid absolute URI is skipped, as the image URL is.
+                        Try
+                            item.link = New Uri(XmlNodeLink.InnerText)
+                        Catch ex As UriFormatException
+                        End Try
                     Else
-                        ' An Atom link with empty text takes its href when rel is alternate.
-                        If (XmlNodeLink.Attributes.GetNamedItem("rel").InnerText = "alternate" AndAlso XmlNodeLink.Attributes.GetNamedItem("href") IsNot Nothing) Then
+                        ' An Atom link with empty text takes its href when rel is alternate or missing.
+                        If ((XmlNodeLink.Attributes.GetNamedItem("rel") Is Nothing OrElse XmlNodeLink.Attributes.GetNamedItem("rel").InnerText = "alternate") AndAlso XmlNodeLink.Attributes.GetNamedItem("href") IsNot Nothing) Then
                             item.link = New Uri(XmlNodeLink.Attributes.GetNamedItem("href").InnerText)
                         End If
                     End If

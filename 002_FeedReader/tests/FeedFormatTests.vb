@@ -13,6 +13,8 @@ Public Class FeedFormatTests
         "<entry><title>I</title><link rel=""alternate"" href=""http://example.com/1""/></entry></feed>", FeedVersion.ATOM03, "http://example.com/1")>
     <InlineData("<feed xmlns=""http://www.w3.org/2005/Atom""><title>C</title><link rel=""alternate"" href=""http://example.com/""/>" &
         "<entry><title>I</title><link rel=""self"" href=""http://example.com/self""/><link rel=""alternate"" href=""http://example.com/1""/></entry></feed>", FeedVersion.ATOM10, "http://example.com/1")>
+    <InlineData("<feed xmlns=""http://www.w3.org/2005/Atom""><title>C</title><link href=""http://example.com/""/>" &
+        "<entry><title>I</title><link href=""http://example.com/1""/></entry></feed>", FeedVersion.ATOM10, "http://example.com/1")>
     Public Sub ReadsEachFormatThroughItsTable(ByVal xml As String, ByVal version As FeedVersion, ByVal itemLink As String)
         Dim result As Feed = New FeedReader(New MemoryStream(Encoding.UTF8.GetBytes(xml))).Read("", "", False)
 
@@ -22,5 +24,20 @@ Public Class FeedFormatTests
         Assert.Equal("http://example.com/", channel.link.ToString())
         Assert.Equal("I", channel.items(0).title)
         Assert.Equal(itemLink, channel.items(0).link.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub ReadsRssItemsWithoutTitleOrWithLinksThatAreNotUris()
+        Dim xml As String = "<rss version=""2.0""><channel><title>C</title><link>http://example.com/</link>" &
+            "<item><description>Only a description</description><link/></item><item><title>Relative</title><link>posts/1.html</link></item></channel></rss>"
+
+        Dim items As FeedItemCollection = New FeedReader(New MemoryStream(Encoding.UTF8.GetBytes(xml))).Read("", "", False).channels(0).items
+
+        Assert.Equal(2, items.Count)
+        Assert.Equal("", items(0).title)
+        Assert.Equal("Only a description", items(0).description)
+        Assert.Equal("about:blank", items(0).link.ToString())
+        Assert.Equal("Relative", items(1).title)
+        Assert.Equal("about:blank", items(1).link.ToString())
     End Sub
 End Class
