@@ -21,16 +21,17 @@ Public Class Logs
             s1 = logsFolder & currentDate.Year.ToString & "_" & currentDate.Month.ToString & "_" & currentDate.Day.ToString & "_parser.txt"
             Dim acquired As Boolean = False
             Try
-                ' This is 1000 polling attempts, not milliseconds. If the slot is not obtained,
-                ' the message is dropped.
+                ' This is 1000 polling attempts a millisecond apart, about a second. If the slot is
+                ' not obtained, the message is dropped.
                 acquired = logsSemaphore.Acquire(1000)
                 If acquired Then
-                    Dim sw As IO.StreamWriter = IO.File.AppendText(s1)
-                    sw.WriteLine(Now.ToLongTimeString)
-                    sw.WriteLine(text)
-                    sw.WriteLine()
-                    sw.Flush()
-                    sw.Close()
+                    Using sw As IO.StreamWriter = IO.File.AppendText(s1)
+                        sw.WriteLine(Now.ToLongTimeString)
+                        sw.WriteLine(text)
+                        sw.WriteLine()
+                        sw.Flush()
+                        sw.Close()
+                    End Using
                 End If
             Catch ex As Exception
             Finally

@@ -15,7 +15,7 @@ Public Class Semaphore
         Return Me.freeSlots
     End Function
     ''' <summary>
-    ''' Polls without waiting. maxAttempts counts failed tries, and a value of 0 or less gives up
+    ''' Polls once a millisecond. maxAttempts counts failed tries, and a value of 0 or less gives up
     ''' after one failure.
     ''' </summary>
     Public Function Acquire(ByVal maxAttempts As Integer) As Boolean
@@ -25,6 +25,7 @@ Public Class Semaphore
             If attempts > 0 AndAlso attempts >= maxAttempts Then
                 Return False
             End If
+            Thread.Sleep(1)
         End While
         Return True
     End Function
