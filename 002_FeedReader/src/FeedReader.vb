@@ -382,7 +382,10 @@ Public Class FeedReader
                     Else
                         ' An Atom link with empty text takes its href when rel is alternate or missing.
                         If ((XmlNodeLink.Attributes.GetNamedItem("rel") Is Nothing OrElse XmlNodeLink.Attributes.GetNamedItem("rel").InnerText = "alternate") AndAlso XmlNodeLink.Attributes.GetNamedItem("href") IsNot Nothing) Then
-                            item.link = New Uri(XmlNodeLink.Attributes.GetNamedItem("href").InnerText)
+                            Try
+                                item.link = New Uri(XmlNodeLink.Attributes.GetNamedItem("href").InnerText)
+                            Catch ex As UriFormatException
+                            End Try
                         End If
                     End If
                 End If

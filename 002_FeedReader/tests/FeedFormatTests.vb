@@ -15,6 +15,8 @@ Public Class FeedFormatTests
         "<entry><title>I</title><link rel=""self"" href=""http://example.com/self""/><link rel=""alternate"" href=""http://example.com/1""/></entry></feed>", FeedVersion.ATOM10, "http://example.com/1")>
     <InlineData("<feed xmlns=""http://www.w3.org/2005/Atom""><title>C</title><link href=""http://example.com/""/>" &
         "<entry><title>I</title><link href=""http://example.com/1""/></entry></feed>", FeedVersion.ATOM10, "http://example.com/1")>
+    <InlineData("<feed xmlns=""http://www.w3.org/2005/Atom""><title>C</title><link rel=""alternate"" href=""http://example.com/""/>" &
+        "<entry><title>I</title><link rel=""alternate"" href=""entries/1.html""/></entry></feed>", FeedVersion.ATOM10, "about:blank")>
     Public Sub ReadsEachFormatThroughItsTable(ByVal xml As String, ByVal version As FeedVersion, ByVal itemLink As String)
         Dim result As Feed = New FeedReader(New MemoryStream(Encoding.UTF8.GetBytes(xml))).Read("", "", False)
 
