@@ -15,7 +15,7 @@ Public Class FeedReader
     ''' Marks a table slot as not mapped for that format. Slots are strings and the Char is compared
     ''' as the text "#".
     ''' </summary>
-    Private Shared empty As Char = Char.Parse("#")
+    Private Shared empty As Char = "#"c
 
     Private Shared channelRSS090_10() As String = {"channel", "title", "link", "description", empty, empty, empty, "dc:date", empty, "image/title", "image/url", "image/link", "dc:language", empty}
 
@@ -92,7 +92,7 @@ Public Class FeedReader
         xmlNode = xmlNodeList(0)
         If Not xmlNode Is Nothing Then
             ' The default namespace alone tells RSS 0.9 from RSS 1.0.
-            Dim temp As String = xmlNode.Attributes.GetNamedItem("xmlns").InnerText.ToString
+            Dim temp As String = xmlNode.Attributes.GetNamedItem("xmlns").InnerText
             rootXmlNode = xmlNode
             Select Case temp
                 Case "http://my.netscape.com/rdf/simple/0.9/"
@@ -111,11 +111,11 @@ Public Class FeedReader
         If Not xmlNode Is Nothing Then
             Dim temp As String = ""
             If xmlNode.Attributes.GetNamedItem("version") IsNot Nothing Then
-                temp = xmlNode.Attributes.GetNamedItem("version").InnerText.ToString
+                temp = xmlNode.Attributes.GetNamedItem("version").InnerText
             End If
             ' The Atom 2005 namespace wins over any version attribute. For example, version="0.3"
             ' with that namespace yields ATOM10.
-            If (xmlNode.Attributes.GetNamedItem("xmlns") IsNot Nothing AndAlso xmlNode.Attributes.GetNamedItem("xmlns").InnerText.ToString = "http://www.w3.org/2005/Atom") Then
+            If (xmlNode.Attributes.GetNamedItem("xmlns") IsNot Nothing AndAlso xmlNode.Attributes.GetNamedItem("xmlns").InnerText = "http://www.w3.org/2005/Atom") Then
                 temp = "1.0"
             End If
             rootXmlNode = xmlNode
@@ -136,7 +136,7 @@ Public Class FeedReader
 
     Private Function searchNode(ByVal xmlNode As XmlNode, ByVal path As String) As XmlNode
         Dim results As XmlNode = Nothing
-        Dim paths() As String = path.Split(Char.Parse("/"))
+        Dim paths() As String = path.Split("/"c)
         Dim attribute As String = ""
         Dim value As String = ""
         Dim alternateName As String = ""
@@ -189,7 +189,7 @@ Public Class FeedReader
         For Each xmlNodeTemp In xmlNodeList
             If xmlNodeTemp.Name = path Then
                 ReDim Preserve itemsXmlNode(counter)
-                itemsXmlNode(counter) = (xmlNodeTemp)
+                itemsXmlNode(counter) = xmlNodeTemp
                 counter += 1
             End If
         Next
@@ -208,7 +208,6 @@ Public Class FeedReader
         Dim channelsMapping() As String
         Dim itemsMapping() As String
         Dim context As XmlNode = Nothing
-        Dim testNode As XmlNode = searchNode(rootXmlNode, "title")
         Dim image As FeedImage
         Dim items As FeedItemCollection
         Dim itemsXmlNode() As XmlNode
@@ -267,7 +266,7 @@ Public Class FeedReader
         End If
         If channelsMapping(4) <> empty Then
             ' Every alternative that exists overwrites the last, so the last one listed wins.
-            Dim list() As String = channelsMapping(4).Split(Char.Parse(";"))
+            Dim list() As String = channelsMapping(4).Split(";"c)
             For Each value In list
                 Dim node As XmlNode = searchNode(context, value)
                 If (node IsNot Nothing) Then
@@ -290,7 +289,7 @@ Public Class FeedReader
         If channelsMapping(7) <> empty Then
             ' The channel date is kept as raw text. For "lastBuildDate;dc:date", dc:date wins when
             ' both are present.
-            Dim list2() As String = channelsMapping(7).Split(Char.Parse(";"))
+            Dim list2() As String = channelsMapping(7).Split(";"c)
             For Each value2 In list2
                 Dim lastBuildNode As XmlNode = searchNode(context, value2)
                 If lastBuildNode IsNot Nothing Then
@@ -307,7 +306,7 @@ Public Class FeedReader
                 category.name = categoryNode.InnerText
                 ' Atom categories carry their name in the term attribute and have empty text.
                 If (category.name = "" AndAlso Not (categoryNode.Attributes.GetNamedItem("term") Is Nothing)) Then
-                    category.name = categoryNode.Attributes.GetNamedItem("term").InnerText.ToString
+                    category.name = categoryNode.Attributes.GetNamedItem("term").InnerText
                 End If
                 categoryCollection.Add(category)
                 channel.categories = categoryCollection
@@ -346,7 +345,7 @@ Public Class FeedReader
         End If
 
         If channelsMapping(12) <> empty Then
-            Dim list3() As String = channelsMapping(12).Split(Char.Parse(";"))
+            Dim list3() As String = channelsMapping(12).Split(";"c)
             For Each value3 In list3
                 Dim languageNode As XmlNode = searchNode(context, value3)
                 If (languageNode IsNot Nothing) Then
@@ -396,7 +395,7 @@ Public Class FeedReader
                     End If
                 End If
                 If itemsMapping(4) <> empty Then
-                    Dim list4() As String = itemsMapping(4).Split(Char.Parse(";"))
+                    Dim list4() As String = itemsMapping(4).Split(";"c)
                     For Each value4 In list4
                         Dim author As XmlNode = searchNode(itemXmlNode, value4)
                         If author IsNot Nothing Then
@@ -405,7 +404,7 @@ Public Class FeedReader
                     Next
                 End If
                 If itemsMapping(5) <> empty Then
-                    Dim list5() As String = itemsMapping(5).Split(Char.Parse(";"))
+                    Dim list5() As String = itemsMapping(5).Split(";"c)
                     For Each value5 In list5
                         ' Each alternative found replaces item.categories, so an item keeps one
                         ' category, from the last alternative present.
@@ -417,7 +416,7 @@ Public Class FeedReader
                         Dim category As FeedCategory = New FeedCategory
                         category.name = categoryList.InnerText
                         If category.name = "" AndAlso Not categoryList.Attributes.GetNamedItem("term") Is Nothing Then
-                            category.name = categoryList.Attributes.GetNamedItem("term").InnerText.ToString
+                            category.name = categoryList.Attributes.GetNamedItem("term").InnerText
                         End If
 
                         categoryCollection.Add(category)
@@ -431,7 +430,7 @@ Public Class FeedReader
                     End If
                 End If
                 If (itemsMapping(7) <> empty) Then
-                    Dim list6() As String = itemsMapping(7).Split(Char.Parse(";"))
+                    Dim list6() As String = itemsMapping(7).Split(";"c)
                     ' The first date that FeedDate parses wins. A parse failure is recorded and
                     ' the next alternative is tried.
                     For Each value6 In list6
