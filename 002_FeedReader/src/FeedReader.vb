@@ -266,9 +266,9 @@ Public Class FeedReader
         End If
         If channelsMapping(4) <> empty Then
             ' Every alternative that exists overwrites the last, so the last one listed wins.
-            Dim list() As String = channelsMapping(4).Split(";"c)
-            For Each value In list
-                Dim node As XmlNode = searchNode(context, value)
+            Dim authorPaths() As String = channelsMapping(4).Split(";"c)
+            For Each authorPath In authorPaths
+                Dim node As XmlNode = searchNode(context, authorPath)
                 If (node IsNot Nothing) Then
                     channel.authorName = node.InnerText
                 End If
@@ -289,9 +289,9 @@ Public Class FeedReader
         If channelsMapping(7) <> empty Then
             ' The channel date is kept as raw text. For "lastBuildDate;dc:date", dc:date wins when
             ' both are present.
-            Dim list2() As String = channelsMapping(7).Split(";"c)
-            For Each value2 In list2
-                Dim lastBuildNode As XmlNode = searchNode(context, value2)
+            Dim datePaths() As String = channelsMapping(7).Split(";"c)
+            For Each datePath In datePaths
+                Dim lastBuildNode As XmlNode = searchNode(context, datePath)
                 If lastBuildNode IsNot Nothing Then
                     channel.lastBuildDate = lastBuildNode.InnerText
                 End If
@@ -345,9 +345,9 @@ Public Class FeedReader
         End If
 
         If channelsMapping(12) <> empty Then
-            Dim list3() As String = channelsMapping(12).Split(";"c)
-            For Each value3 In list3
-                Dim languageNode As XmlNode = searchNode(context, value3)
+            Dim languagePaths() As String = channelsMapping(12).Split(";"c)
+            For Each languagePath In languagePaths
+                Dim languageNode As XmlNode = searchNode(context, languagePath)
                 If (languageNode IsNot Nothing) Then
                     channel.language = languageNode.InnerText
                 End If
@@ -395,28 +395,28 @@ Public Class FeedReader
                     End If
                 End If
                 If itemsMapping(4) <> empty Then
-                    Dim list4() As String = itemsMapping(4).Split(";"c)
-                    For Each value4 In list4
-                        Dim author As XmlNode = searchNode(itemXmlNode, value4)
+                    Dim authorPaths() As String = itemsMapping(4).Split(";"c)
+                    For Each authorPath In authorPaths
+                        Dim author As XmlNode = searchNode(itemXmlNode, authorPath)
                         If author IsNot Nothing Then
                             item.author = author.InnerText
                         End If
                     Next
                 End If
                 If itemsMapping(5) <> empty Then
-                    Dim list5() As String = itemsMapping(5).Split(";"c)
-                    For Each value5 In list5
+                    Dim categoryPaths() As String = itemsMapping(5).Split(";"c)
+                    For Each categoryPath In categoryPaths
                         ' Each alternative found replaces item.categories, so an item keeps one
                         ' category, from the last alternative present.
-                        Dim categoryList As XmlNode = searchNode(itemXmlNode, value5)
-                        If (categoryList Is Nothing) Then
+                        Dim categoryNode As XmlNode = searchNode(itemXmlNode, categoryPath)
+                        If (categoryNode Is Nothing) Then
                             Continue For
                         End If
                         Dim categoryCollection As FeedCategoryCollection = New FeedCategoryCollection
                         Dim category As FeedCategory = New FeedCategory
-                        category.name = categoryList.InnerText
-                        If category.name = "" AndAlso Not categoryList.Attributes.GetNamedItem("term") Is Nothing Then
-                            category.name = categoryList.Attributes.GetNamedItem("term").InnerText
+                        category.name = categoryNode.InnerText
+                        If category.name = "" AndAlso Not categoryNode.Attributes.GetNamedItem("term") Is Nothing Then
+                            category.name = categoryNode.Attributes.GetNamedItem("term").InnerText
                         End If
 
                         categoryCollection.Add(category)
@@ -430,11 +430,11 @@ Public Class FeedReader
                     End If
                 End If
                 If (itemsMapping(7) <> empty) Then
-                    Dim list6() As String = itemsMapping(7).Split(";"c)
+                    Dim datePaths() As String = itemsMapping(7).Split(";"c)
                     ' The first date that FeedDate parses wins. A parse failure is recorded and
                     ' the next alternative is tried.
-                    For Each value6 In list6
-                        Dim xmlDate As XmlNode = searchNode(itemXmlNode, value6)
+                    For Each datePath In datePaths
+                        Dim xmlDate As XmlNode = searchNode(itemXmlNode, datePath)
                         If xmlDate IsNot Nothing Then
                             Try
                                 Dim d As New FeedDate(xmlDate.InnerText, True)
