@@ -173,13 +173,9 @@ Public Class Feed
         Dim readerFeed As Feed = Nothing
         Dim feedStream As Stream = Nothing
         Dim encoding As String = ""
-        ' The URI is re-parsed only to read its scheme, which selects the branch below.
-        Dim requestUri As System.Uri = New System.Uri(request.RequestUri.ToString())
         url = request.RequestUri.ToString()
 
-        Dim scheme As String = requestUri.Scheme
-
-        Select Case scheme
+        Select Case request.RequestUri.Scheme
             Case "http", "https"
                 Try
                     request.UserAgent = userAgent
@@ -605,8 +601,8 @@ Public Class FeedDate
         ' Drops the optional weekday prefix such as "Tue, ". The rest must be "day month year
         ' hh:mm:ss zone" separated by single spaces, or an index below throws.
         date_ = dateString.Substring(dateString.IndexOf(",") + 1).TrimStart()
-        dateTable = date_.Split(Char.Parse(" "))
-        heureTable = dateTable(3).Split(Char.Parse(":"))
+        dateTable = date_.Split(" "c)
+        heureTable = dateTable(3).Split(":"c)
 
         jour = Integer.Parse(dateTable(0))
         ' An unknown or differently cased month name gives IndexOf -1, so mois becomes 0. The
@@ -634,19 +630,17 @@ Public Class FeedDate
     End Sub
 
     Private Sub CheckDateATOM(ByVal dateString As String)
-        Dim dateTable As String = dateString
-
         ' Reads fixed positions of "yyyy-MM-ddTHH:mm:ss". A shorter string throws from Substring,
         ' and the constructor then falls back to the current time.
-        jour = Integer.Parse(dateTable.Substring(8, 2))
-        mois = Integer.Parse(dateTable.Substring(5, 2))
-        annee = Integer.Parse(dateTable.Substring(0, 4))
-        heures = Integer.Parse(dateTable.Substring(11, 2))
-        minutes = Integer.Parse(dateTable.Substring(14, 2))
-        secondes = Integer.Parse(dateTable.Substring(17, 2))
+        jour = Integer.Parse(dateString.Substring(8, 2))
+        mois = Integer.Parse(dateString.Substring(5, 2))
+        annee = Integer.Parse(dateString.Substring(0, 4))
+        heures = Integer.Parse(dateString.Substring(11, 2))
+        minutes = Integer.Parse(dateString.Substring(14, 2))
+        secondes = Integer.Parse(dateString.Substring(17, 2))
         ' Everything after the seconds and their fraction counts as the zone. "Z" and ".25Z" give 0,
         ' and "+01:00" gives 1.
-        GMT = CheckGMT(dateTable.Substring(19).TrimStart(".0123456789".ToCharArray()))
+        GMT = CheckGMT(dateString.Substring(19).TrimStart(".0123456789".ToCharArray()))
 
         Dim pubDate As DateTime = New DateTime(annee, mois, jour, heures, minutes, secondes)
         pubDate = pubDate.AddHours(-GMT)
@@ -756,8 +750,7 @@ Public Class FeedDate
     ''' four-digit year. Character positions 2, 5, 10, 13 and 16 are separators and are not checked.
     ''' </summary>
     Public Shared Function StringToDateFR(ByVal DateString As String) As Date
-        Dim datetime As New Date(Integer.Parse(DateString.Substring(6, 4)), Integer.Parse(DateString.Substring(3, 2)), Integer.Parse(DateString.Substring(0, 2)), Integer.Parse(DateString.Substring(11, 2)), Integer.Parse(DateString.Substring(14, 2)), Integer.Parse(DateString.Substring(17, 2)))
-        Return datetime
+        Return New Date(Integer.Parse(DateString.Substring(6, 4)), Integer.Parse(DateString.Substring(3, 2)), Integer.Parse(DateString.Substring(0, 2)), Integer.Parse(DateString.Substring(11, 2)), Integer.Parse(DateString.Substring(14, 2)), Integer.Parse(DateString.Substring(17, 2)))
     End Function
 
     ''' <summary>
