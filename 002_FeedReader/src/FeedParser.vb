@@ -13,7 +13,7 @@ Public Class ExceptionCollection
 
     Private lastException As Exception = Nothing
 
-    Default Public Property this(ByVal index As Integer) As Exception
+    Default Public Property items(ByVal index As Integer) As Exception
         Get
             Return CType(MyBase.List(index), Exception)
         End Get
