@@ -10,7 +10,7 @@ Public Class RSSXpressWebRequest
     Private Shared Function UseProxy(ByVal hwebrequest As HttpWebRequest, ByVal noProxyFor As String) As Boolean
         Dim noProxyHosts() As String
         Dim result As Boolean
-        Dim temp As String
+        Dim noProxyHost As String
         Dim separators() As Char = {","c, ";"c, " "c}
 
         ' Asterisks are dropped, so a wildcard entry such as "*.lan" becomes a plain substring
@@ -18,11 +18,11 @@ Public Class RSSXpressWebRequest
         noProxyFor = noProxyFor.Replace("*", "")
         noProxyHosts = noProxyFor.Split(separators)
         result = True
-        For Each temp In noProxyHosts
+        For Each noProxyHost In noProxyHosts
             ' Split yields empty entries between adjacent separators. They must be skipped,
             ' because every host contains "" and would then bypass the proxy.
-            If Not temp = "" Then
-                If hwebrequest.Address.Host.ToLower.Contains(temp.ToLower) Then
+            If Not noProxyHost = "" Then
+                If hwebrequest.Address.Host.ToLower.Contains(noProxyHost.ToLower) Then
                     result = False
                     Exit For
                 End If

@@ -14,18 +14,18 @@ Public Class Logs
 
     Public Sub WriteLogs(ByVal text As String)
         If activateLogs Then
-            Dim s1 As String
+            Dim logFile As String
             Dim currentDate As DateTime = DateTime.Now
             ' The folder is concatenated as given, so it needs a trailing separator. Month and day
             ' are not zero-padded.
-            s1 = logsFolder & currentDate.Year.ToString & "_" & currentDate.Month.ToString & "_" & currentDate.Day.ToString & "_parser.txt"
+            logFile = logsFolder & currentDate.Year.ToString & "_" & currentDate.Month.ToString & "_" & currentDate.Day.ToString & "_parser.txt"
             Dim acquired As Boolean = False
             Try
                 ' This is 1000 polling attempts a millisecond apart, about a second. If the slot is
                 ' not obtained, the message is dropped.
                 acquired = logsSemaphore.Acquire(1000)
                 If acquired Then
-                    Using sw As IO.StreamWriter = IO.File.AppendText(s1)
+                    Using sw As IO.StreamWriter = IO.File.AppendText(logFile)
                         sw.WriteLine(Now.ToLongTimeString)
                         sw.WriteLine(text)
                         sw.WriteLine()

@@ -5,11 +5,11 @@ Imports System.Threading
 ''' </summary>
 Public Class Semaphore
     Private freeSlots As Integer
-    Private sephamoreName As String
+    Private semaphoreName As String
 
     Public Sub New(ByVal threadLimit As Integer, ByVal name As String)
         Me.freeSlots = threadLimit
-        Me.sephamoreName = name
+        Me.semaphoreName = name
     End Sub
     Friend Function getFreeSlots() As Integer
         Return Me.freeSlots
