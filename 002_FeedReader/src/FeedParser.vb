@@ -409,8 +409,8 @@ Public Class FeedImage
     ''' <summary>
     ''' -1 means the feed gave no size. Check keeps the value at -1 or above.
     ''' </summary>
-    Private _width As Integer = -1
-    Private _height As Integer = -1
+    Private _width As Integer = FeedDefault.intVar
+    Private _height As Integer = FeedDefault.intVar
 
     Public Property url() As System.Uri
         Get

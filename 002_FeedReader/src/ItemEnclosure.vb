@@ -4,7 +4,7 @@ Public Class ItemEnclosure
     ''' -1 means no length was given. Read sets it only when the length attribute is present and not
     ''' empty.
     ''' </summary>
-    Private _lenght As Long = -1
+    Private _lenght As Long = FeedDefault.longVar
     Private _type As String = ""
 
     Public Property url() As String
